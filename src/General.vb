@@ -1,0 +1,156 @@
+Imports System.Data.OleDb
+Imports System.Drawing.Text
+
+Module General
+
+#Region "Public Variables"
+
+    Public dbConn As OleDbConnection
+    Public dbCommand As OleDbCommand
+    Public dbReader As OleDbDataReader
+
+    Public stationID As Integer
+
+    Public privateFonts As PrivateFontCollection
+
+#End Region
+
+#Region "Public Constants"
+
+    ''' <summary>
+    ''' Station IDs run from 0 to 18 without gaps, in line order. Each one needs a matching Case in
+    ''' getFieldName.
+    ''' </summary>
+    Public Const HOTEL_VarsityLakes As Integer = 0
+    Public Const HOTEL_Robina As Integer = 1
+    Public Const HOTEL_Nerang As Integer = 2
+    Public Const HOTEL_Helensvale As Integer = 3
+    Public Const HOTEL_Coomera As Integer = 4
+    Public Const HOTEL_Ormeau As Integer = 5
+    Public Const HOTEL_Beenleigh As Integer = 6
+    Public Const HOTEL_Loganlea As Integer = 7
+    Public Const HOTEL_Altandi As Integer = 8
+    Public Const HOTEL_ParkRoad As Integer = 9
+    Public Const HOTEL_SouthBank As Integer = 10
+    Public Const HOTEL_SouthBrisbane As Integer = 11
+    Public Const HOTEL_RomaStreet As Integer = 12
+    Public Const HOTEL_Central As Integer = 13
+    Public Const HOTEL_FortitudeValley As Integer = 14
+    Public Const HOTEL_BowenHills As Integer = 15
+    Public Const HOTEL_Albion As Integer = 16
+    Public Const HOTEL_Wooloowin As Integer = 17
+    Public Const HOTEL_EagleJunction As Integer = 18
+
+#End Region
+
+#Region "Public Variables "
+    Public stationNames() As String
+    Public stationNameCount As Integer
+#End Region
+
+#Region "Form Display"
+    Public screenPortrait As Boolean
+#End Region
+
+#Region "Get Field Name"
+    ''' <summary>
+    ''' Maps a station ID to its lowercase database field name. An ID outside 0 to 18 matches no
+    ''' Case and returns an empty string.
+    ''' </summary>
+    Public Function getFieldName(ByVal stationID As Integer) As String
+        Dim fieldName As String = ""
+
+        Select Case stationID
+            Case HOTEL_VarsityLakes
+                fieldName = "varsitylakes"
+            Case HOTEL_Robina
+                fieldName = "robina"
+            Case HOTEL_Nerang
+                fieldName = "nerang"
+            Case HOTEL_Helensvale
+                fieldName = "helensvale"
+            Case HOTEL_Coomera
+                fieldName = "coomera"
+            Case HOTEL_Ormeau
+                fieldName = "ormeau"
+            Case HOTEL_Beenleigh
+                fieldName = "beenleigh"
+            Case HOTEL_Loganlea
+                fieldName = "loganlea"
+            Case HOTEL_Altandi
+                fieldName = "altandi"
+            Case HOTEL_ParkRoad
+                fieldName = "parkroad"
+            Case HOTEL_SouthBank
+                fieldName = "southbank"
+            Case HOTEL_SouthBrisbane
+                fieldName = "southbrisbane"
+            Case HOTEL_RomaStreet
+                fieldName = "romastreet"
+            Case HOTEL_Central
+                fieldName = "central"
+            Case HOTEL_FortitudeValley
+                fieldName = "fortitudevalley"
+            Case HOTEL_BowenHills
+                fieldName = "bowenhills"
+            Case HOTEL_Albion
+                fieldName = "albion"
+            Case HOTEL_Wooloowin
+                fieldName = "wooloowin"
+            Case HOTEL_EagleJunction
+                fieldName = "eaglejunction"
+        End Select
+
+        Return fieldName
+    End Function
+#End Region
+
+#Region "Database Functions"
+    ''' <summary>
+    ''' Opens the shared connection and attaches dbCommand to it. If the file cannot be opened, it
+    ''' shows the reason and returns False.
+    ''' </summary>
+    Public Function connectToDatabase() As Boolean
+        Dim connected As Boolean = False
+
+        Dim dbFilePath As String
+        ' CommonApplicationData is shared by all Windows users, so every account reads the same
+        ' database file.
+        dbFilePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\Jalnonia\jalnoniahotel11.0.mdb"
+
+        Dim connString As String
+
+        ' The Jet 4.0 provider is only available to 32-bit processes.
+        connString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbFilePath & ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD;"
+
+        Try
+            dbConn = New OleDb.OleDbConnection(connString)
+            dbConn.Open()
+
+            ' This runs only after Open succeeds, so a failed open creates no new command.
+            dbCommand = New OleDb.OleDbCommand
+            dbCommand.Connection = dbConn
+
+        Catch ex As Exception
+            MsgBox("SelnoVel was unable to open the local data table!" & vbNewLine & "Reason: " & ex.Message, vbCritical)
+            Return connected
+        End Try
+
+        connected = True
+
+        Return connected
+    End Function
+
+    ''' <summary>
+    ''' Call this only after connectToDatabase has returned True. If no connection was ever made,
+    ''' dbCommand is Nothing and the Dispose call throws.
+    ''' </summary>
+    Public Sub closeDBConnection()
+        dbCommand.Dispose()
+        dbConn.Close()
+
+        dbConn.Dispose()
+    End Sub
+#End Region
+
+End Module
