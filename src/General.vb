@@ -105,6 +105,28 @@ Module General
     End Function
 #End Region
 
+#Region "Start"
+    ''' <summary>
+    ''' The program's start: sets the globals, opens the data file and shows the board over the whole
+    ''' primary screen until it closes.
+    ''' </summary>
+    Public Sub Main()
+        stationID = My.Settings.StationID
+        stationNames = {"Varsity Lakes", "Robina", "Nerang", "Helensvale", "Coomera", "Ormeau", "Beenleigh", "Loganlea", "Altandi", "Park Road", "South Bank", "South Brisbane", "Roma Street", "Central", "Fortitude Valley", "Bowen Hills", "Albion", "Wooloowin", "Eagle Junction"}
+        stationNameCount = stationNames.Length
+        screenPortrait = Screen.PrimaryScreen.Bounds.Height > Screen.PrimaryScreen.Bounds.Width
+
+        privateFonts = New PrivateFontCollection
+        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans.ttf"))
+        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans-Bold.ttf"))
+
+        If Not connectToDatabase() Then Return
+
+        Application.Run(New frmCountdown With {.Bounds = Screen.PrimaryScreen.Bounds})
+        closeDBConnection()
+    End Sub
+#End Region
+
 #Region "Database Functions"
     ''' <summary>
     ''' Opens the shared connection and attaches dbCommand to it. If the file cannot be opened, it

@@ -41,6 +41,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public ReadOnly Property StationID() As Integer
+            Get
+                Return CType(Me("StationID"),Integer)
+            End Get
+        End Property
     End Class
 End Namespace
 
