@@ -16,8 +16,9 @@ Public Class frmCountdown
 	''' <summary>
 	''' Holds the screen to draw on the next call, not the one showing now. With trains due, 0 is
 	''' countdown, 1 stations, 2 tickets and 3 photos. With none, 0 and 1 are the two no-trains
-	''' passes and 2 is photos. The no-trains routines read it after drawScreen has advanced it, so
-	''' the first pass sees 1 and the second sees 2.
+	''' passes and 2 is photos; 3, left by the tickets screen, also starts the first pass. The
+	''' no-trains routines read it after drawScreen has advanced it, so the first pass sees 1 and the
+	''' second sees 2.
 	''' </summary>
 	Private screenNumber As Integer		' Used to select the next screen to draw
 	''' <summary>
@@ -204,7 +205,7 @@ Public Class frmCountdown
             timerCount = 0
             ' Every no-trains-cycle screen, including the photo step, is held for 15 seconds.
             ScreenTimer.Enabled = True
-            If screenNumber = 0 Then
+            If screenNumber = 0 OrElse screenNumber = 3 Then
                 screenNumber = 1
                 If screenPortrait = False Then
                     drawNoTrainsLandscape(gfx)
@@ -1066,7 +1067,7 @@ Public Class frmCountdown
         Dim imageFiles() As String
         Dim photoImage As Image
 
-        imageFiles = System.IO.Directory.GetFiles(Application.StartupPath & "\images")
+        imageFiles = System.IO.Directory.GetFiles(IO.Path.Combine(Application.StartupPath, "images"))
 
         ' Also covers a folder that has shrunk since the last call. drawScreen has already checked
         ' that it is not empty.
