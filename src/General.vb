@@ -119,12 +119,27 @@ Module General
         privateFonts = New PrivateFontCollection
         privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans.ttf"))
         privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans-Bold.ttf"))
+        refreshMonoFontMap()
 
         If Not connectToDatabase() Then Return
 
         Application.Run(New frmCountdown With {.Bounds = Screen.PrimaryScreen.Bounds})
         closeDBConnection()
     End Sub
+
+    ''' <summary>
+    ''' Under Mono, GDI+ is libgdiplus, and its version 6.1 does not tell Pango about fonts added to a
+    ''' private collection: their text draws as empty boxes and measures to wrong sizes. This tells
+    ''' Pango that the collection's fonts have changed. Elsewhere it does nothing.
+    ''' </summary>
+    Private Sub refreshMonoFontMap()
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return
+        ' libgdiplus keeps a collection as its fontconfig font set, config and Pango font map, in that order.
+        Dim collection As IntPtr = GetType(FontCollection).GetField("_nativeFontCollection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(privateFonts)
+        pango_fc_font_map_config_changed(Runtime.InteropServices.Marshal.ReadIntPtr(collection, 2 * IntPtr.Size))
+    End Sub
+
+    Private Declare Sub pango_fc_font_map_config_changed Lib "libpangoft2-1.0.so.0" (ByVal fontMap As IntPtr)
 #End Region
 
 #Region "Database Functions"

@@ -72,6 +72,20 @@ Public Module Timetable
         Return Now.AddMinutes(minutes).ToString("HH:mm")
     End Function
 
+    ''' <summary>A departure half an hour ago: never in the one-hour window, so it leaves a schedule with no trains due.</summary>
+    Public ReadOnly Property Gone As String
+        Get
+            Return InMinutes(-30)
+        End Get
+    End Property
+
+    ''' <summary>From 23:00 the program's one-hour window is empty by design, so no train is ever due.</summary>
+    Public ReadOnly Property TrainsCanBeDue As Boolean
+        Get
+            Return Now.Hour < 23
+        End Get
+    End Property
+
     ''' <summary>One departure from this station in each of the weekday rule's schedules, 1 to 4.</summary>
     Public Function EverySchedule(ByVal departs As String) As Tuple(Of Integer, String)()
         Return Enumerable.Range(1, 4).Select(Function(schedule) Tuple.Create(schedule, departs)).ToArray()
@@ -145,6 +159,16 @@ Public Class Board
     Public Function ColourAt(ByVal shot As Bitmap, ByVal x As Single, ByVal y As Single) As Color
         Dim pixel = shot.GetPixel(CInt(x * Across), CInt(y * Down))
         Return Color.FromArgb(pixel.R, pixel.G, pixel.B)
+    End Function
+
+    ''' <summary>Whether a colour appears inside a rectangle of the design grid.</summary>
+    Public Function Shows(ByVal shot As Bitmap, ByVal colour As Color, ByVal area As RectangleF) As Boolean
+        For x = CInt(area.Left * Across) To CInt(area.Right * Across)
+            For y = CInt(area.Top * Down) To CInt(area.Bottom * Down)
+                If shot.GetPixel(x, y).ToArgb() = colour.ToArgb() Then Return True
+            Next
+        Next
+        Return False
     End Function
 
     ''' <summary>Calls one of the board's own private handlers, such as a timer's Tick.</summary>
