@@ -31,7 +31,11 @@ Public Class CycleTests
         Try
             Using board As New Board(False)
                 ' One photo a step, in the order the folder lists them, then back to the first.
-                Dim listed = Directory.GetFiles(Images).Select(Function(photo) New Bitmap(photo).GetPixel(5, 5).ToArgb()).ToArray()
+                Dim listed = Directory.GetFiles(Images).Select(Function(photo)
+                                                                    Using image As New Bitmap(photo)
+                                                                        Return image.GetPixel(5, 5).ToArgb()
+                                                                    End Using
+                                                                End Function).ToArray()
                 For Each colour In listed.Concat(listed.Take(1))
                     Assert.Equal({"no trains 1", "no trains 2"}, Steps(board, 2))
                     Assert.Equal(colour, board.Painted().GetPixel(5, 5).ToArgb())

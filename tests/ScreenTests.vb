@@ -118,17 +118,18 @@ Public Class ScreenTests
             Application.DoEvents()
             board.Refresh()
             Dim screen = New Bitmap(board.Width, board.Height)
-            Using gfx = Graphics.FromImage(screen)
-                gfx.CopyFromScreen(board.Location, Point.Empty, board.Size)
-            End Using
+            Dim capture = Sub()
+                              Using gfx = Graphics.FromImage(screen)
+                                  gfx.CopyFromScreen(board.Location, Point.Empty, board.Size)
+                              End Using
+                          End Sub
+            capture()
             Assert.Equal("stations", board.ScreenOf(screen))
             Assert.Equal(White, board.ColourAt(screen, 238, 40))
             Assert.Equal(White, board.ColourAt(screen, 238, 90))
 
             Dim highlighted = Function(row As Integer) As Boolean
-                                  Using gfx = Graphics.FromImage(screen)
-                                      gfx.CopyFromScreen(board.Location, Point.Empty, board.Size)
-                                  End Using
+                                  capture()
                                   Return board.Shows(screen, Color.FromArgb(255, 255, 0), New RectangleF(16.5, 36 + 12 * row, 50, 7))
                               End Function
             For tick = 1 To 5
