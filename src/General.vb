@@ -117,8 +117,8 @@ Module General
         screenPortrait = Screen.PrimaryScreen.Bounds.Height > Screen.PrimaryScreen.Bounds.Width
 
         privateFonts = New PrivateFontCollection
-        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans.ttf"))
-        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "DejaVuSans-Bold.ttf"))
+        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "RobotoCondensed-Regular.ttf"))
+        privateFonts.AddFontFile(IO.Path.Combine(Application.StartupPath, "RobotoCondensed-Bold.ttf"))
         refreshMonoFontMap()
 
         If Not connectToDatabase() Then Return

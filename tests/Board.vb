@@ -26,7 +26,7 @@ Public Class Program
     Private ReadOnly fontsAdded As New List(Of String)
 
     Public Sub New()
-        For Each font In {"DejaVuSans.ttf", "DejaVuSans-Bold.ttf"}
+        For Each font In {"RobotoCondensed-Regular.ttf", "RobotoCondensed-Bold.ttf"}
             Dim besideProgram = Path.Combine(Application.StartupPath, font)
             If Not File.Exists(besideProgram) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, font), besideProgram) : fontsAdded.Add(besideProgram)
         Next

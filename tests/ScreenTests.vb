@@ -164,7 +164,17 @@ Public Class ScreenTests
                 Dim tickets = board.Painted()
                 Assert.Equal("other", board.ScreenOf(tickets))
                 Assert.True(board.Shows(tickets, Title, If(portrait, New RectangleF(10, 90, 133, 40), New RectangleF(20, 40, 246, 40))))
-                Assert.Equal(portrait, board.Shows(tickets, White, New RectangleF(If(portrait, 76.5F, 143), 10, 0, 40)))
+                Assert.Equal(portrait, board.Shows(tickets, White, New RectangleF(If(portrait, 76.5F, 143), 10, 0, 50)))
+                If portrait Then
+                    ' The title and its circle stay inside the form: the outermost columns of the
+                    ' title's rows are background, and the circle's sides show within them.
+                    For y = CInt(100 * board.Down) To CInt(125 * board.Down)
+                        Assert.Equal(Background.ToArgb(), tickets.GetPixel(0, y).ToArgb())
+                        Assert.Equal(Background.ToArgb(), tickets.GetPixel(board.Width - 1, y).ToArgb())
+                    Next
+                    Assert.True(board.Shows(tickets, White, New RectangleF(0, 100, 10, 25)))
+                    Assert.True(board.Shows(tickets, White, New RectangleF(143, 100, 9, 25)))
+                End If
             End Using
         Next
     End Sub

@@ -16,11 +16,11 @@ Public Class StartTests
         Assert.Equal("Varsity Lakes", stationNames(0))
         Assert.Equal("Eagle Junction", stationNames(stationNameCount - 1))
         Assert.Equal(19, stationNameCount)
-        Assert.Equal("DejaVu Sans", privateFonts.Families(0).Name)
+        Assert.Equal("Roboto Condensed", privateFonts.Families(0).Name)
         Using canvas As New Bitmap(1, 1), gfx = Graphics.FromImage(canvas), font As New Font(privateFonts.Families(0), 40, FontStyle.Bold, GraphicsUnit.Pixel)
             Dim measured = gfx.MeasureString("Varsity Lakes", font)
             Assert.InRange(measured.Height, 40, 60)
-            Assert.InRange(measured.Width, 250, 350)
+            Assert.InRange(measured.Width, 180, 250)
         End Using
     End Sub
 
