@@ -36,6 +36,11 @@ Public Class frmCountdown
 	''' </summary>
 	Private thisStationCount As Integer
 	Private thisPhotoCount As Integer
+	''' <summary>
+	''' The time that drawScreen's one-hour window starts from. The countdown and stations routines
+	''' query the same window, so a minute turning over between the queries cannot leave them no row.
+	''' </summary>
+	Private windowStart As Date
 #End Region
 
     Private Sub frmCountdown_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -113,12 +118,12 @@ Public Class frmCountdown
         seasonPeriod = getFieldName(stationID)
 
         ' Get the departure times for this station and see if there is one within the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & Now.AddHours(1).ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        windowStart = Now
+        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
 
         ' The window is strictly after the current minute and up to and including one hour later,
         ' compared as 24-hour HH:mm literals. Example: at 14:03 it matches 14:04 through 15:03.
-        ' From 23:00 on, the upper bound formats as an early-morning time that is below the lower
-        ' bound.
+        ' From 23:00 on, the window ends at 23:59, since an hour on would wrap below its start.
         dbReader = dbCommand.ExecuteReader
         dbReader.Read()
 
@@ -316,7 +321,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & Now.AddHours(1).ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
         ' Same window as drawScreen. Rows come back in time order, so index 0 is the next
         ' departure and index 1 the one after.
         dbReader = dbCommand.ExecuteReader
@@ -499,7 +504,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & Now.AddHours(1).ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
         ' Same window as drawScreen, earliest first, so index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 
@@ -665,7 +670,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & Now.AddHours(1).ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
         ' Same window and order as drawScreen; index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 
@@ -893,7 +898,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & Now.AddHours(1).ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
         ' Same window and order as drawScreen; index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 

@@ -79,12 +79,10 @@ Public Module Timetable
         End Get
     End Property
 
-    ''' <summary>From 23:00 the program's one-hour window is empty by design, so no train is ever due.</summary>
-    Public ReadOnly Property TrainsCanBeDue As Boolean
-        Get
-            Return Now.Hour < 23
-        End Get
-    End Property
+    ''' <summary>Whether a departure so many minutes on is still today: the program's one-hour window ends at 23:59.</summary>
+    Public Function TrainsCanBeDue(ByVal minutes As Integer) As Boolean
+        Return Now.AddMinutes(minutes).Date = Today
+    End Function
 
     ''' <summary>One departure from this station in each of the weekday rule's schedules, 1 to 4.</summary>
     Public Function EverySchedule(ByVal departs As String) As Tuple(Of Integer, String)()

@@ -55,7 +55,7 @@ Public Class CycleTests
                 Using board As New Board(True)
                     Assert.Equal({"no trains 1", "no trains 2", "no trains 1", "no trains 2"}, Steps(board, 4))
                 End Using
-                If Not TrainsCanBeDue Then Continue For
+                If Not TrainsCanBeDue(20) Then Continue For
                 Timetable.Write(EverySchedule(InMinutes(20)))
                 Using board As New Board(False)
                     Assert.Equal({"countdown", "stations", "other", "countdown", "stations"}, Steps(board, 5))
@@ -68,7 +68,7 @@ Public Class CycleTests
 
     <Fact>
     Public Sub WithTrainsTheCycleRunsCountdownStationsTicketsPhotosEachFor15Seconds()
-        If Not TrainsCanBeDue Then Return
+        If Not TrainsCanBeDue(20) Then Return
         Timetable.Write(EverySchedule(InMinutes(20)))
         AddPhoto("1.png", Color.Red)
         Try
@@ -94,7 +94,7 @@ Public Class CycleTests
     Public Sub WhenTheLastTrainLeavesDuringTicketsTheNoTrainsCycleStarts()
         Timetable.Write(EverySchedule(InMinutes(20)))
         Using board As New Board(False)
-            If TrainsCanBeDue Then Assert.Equal({"countdown", "stations", "other"}, Steps(board, 3))
+            If TrainsCanBeDue(20) Then Assert.Equal({"countdown", "stations", "other"}, Steps(board, 3))
             Timetable.Write(EverySchedule(Gone))
             Assert.Equal({"no trains 1", "no trains 2"}, Steps(board, 2))
         End Using
@@ -102,8 +102,9 @@ Public Class CycleTests
 
     <Fact>
     Public Sub NoTrainsShowsTheNextDepartureLaterTodayElseTheFirstOfTomorrowsSchedule()
-        ' At 22:58 a train at 23:58 is due within the hour; wait for the next minute.
-        If Now.ToString("HH:mm") = "22:58" Then Threading.Thread.Sleep((61 - Now.Second) * 1000)
+        ' From 22:58 a train at 23:58 is due within the hour, so nothing later today is outside it
+        ' (from 22:57 when Write waits for the next minute).
+        If Now.ToString("HH:mm") >= "22:57" Then Return
         Dim tomorrow = {Tuple.Create(Today.AddDays(1), 7)}
         Dim digits = Function(portrait As Boolean)
                          Using board As New Board(portrait), shot = board.Painted()

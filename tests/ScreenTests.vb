@@ -58,7 +58,7 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub TodaysScheduleComesFromAHolidayRowElseTheWeekday()
-        Dim due = If(TrainsCanBeDue, "countdown", "no trains 1")
+        Dim due = If(TrainsCanBeDue(20), "countdown", "no trains 1")
         Dim holiday = EverySchedule(Gone).Concat({Tuple.Create(9, InMinutes(20))}).ToArray()
         Timetable.Write(holiday, {Tuple.Create(Today, 9)})
         Using board As New Board(False)
@@ -79,7 +79,7 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub CountdownShowsTheNextTwoDeparturesWithProgressColouredByMinutesLeft()
-        If Not TrainsCanBeDue Then Return
+        If Not TrainsCanBeDue(55) Then Return
         Timetable.Write(Trains(10, 40, 55))
         Using board As New Board(False), shot = board.Painted()
             Assert.Equal(Red, board.ColourAt(shot, 286 / 3 - 19, 113))
@@ -105,13 +105,30 @@ Public Class ScreenTests
         End Using
         Timetable.Write(Trains(60))
         Using board As New Board(False)
-            Assert.Equal(If(TrainsCanBeDue, "countdown", "no trains 1"), board.ScreenOf(board.Painted()))
+            Assert.Equal(If(TrainsCanBeDue(60), "countdown", "no trains 1"), board.ScreenOf(board.Painted()))
         End Using
+        ' From 23:00 the window ends at 23:59 and does not wrap past midnight. A time zone puts the
+        ' clock at 23:00 to 23:57, so a train at 23:59 is due.
+        If Date.UtcNow.Minute >= 58 Then Threading.Thread.Sleep(((60 - Date.UtcNow.Minute) * 60 - Date.UtcNow.Second + 1) * 1000)
+        Dim zone = Environment.GetEnvironmentVariable("TZ")
+        Dim offset = (23 - Date.UtcNow.Hour + 36) Mod 24 - 12
+        Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(offset > 0, "-", "+") & Math.Abs(offset))
+        TimeZoneInfo.ClearCachedData()
+        Try
+            Assert.Equal(23, Now.Hour)
+            Timetable.Write(EverySchedule("23:59"))
+            Using board As New Board(False)
+                Assert.Equal("countdown", board.ScreenOf(board.Painted()))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
     End Sub
 
     <Fact>
     Public Sub StationsScreenHighlightsEachNameInTurnThenMovesOnToTickets()
-        If Not TrainsCanBeDue Then Return
+        If Not TrainsCanBeDue(20) Then Return
         Timetable.Write(Trains(10, 20))
         Using board As New Board(False)
             board.Show()
@@ -155,7 +172,7 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub TicketsFollowStationsInBothOrientations()
-        If Not TrainsCanBeDue Then Return
+        If Not TrainsCanBeDue(10) Then Return
         Timetable.Write(Trains(10))
         For Each portrait In {False, True}
             Using board As New Board(portrait)
