@@ -283,6 +283,7 @@ Public Class frmCountdown
         ' line height, so the title is centred vertically on unit 27 whatever its text.
         gfx.DrawString(titleString, thisFont, stubBrush, CType(Me.Width / 2 - gfx.MeasureString(titleString, thisFont).Width / 2, Single), CType(((Me.Height / 160) * 27) - gfx.MeasureString(TimeString, thisFont).Height / 2, Single))
 
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 8.5, Single), FontStyle.Regular, GraphicsUnit.Pixel)
         titleString = "to Domestic and International"
         gfx.DrawString(titleString, thisFont, Brushes.White, CType(Me.Width / 2 - gfx.MeasureString(titleString, thisFont).Width / 2, Single), CType((Me.Height / 160) * 36.5, Single))
@@ -338,12 +339,14 @@ Public Class frmCountdown
 
         ' Draw the centre block
         stubBrush.Color = Color.FromArgb(200, 229, 246)
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 4, FontStyle.Bold, GraphicsUnit.Pixel)
         titleString = "Domestic & International"
 
         gfx.DrawString(titleString, thisFont, stubBrush, CType(Me.Width / 3 - gfx.MeasureString(titleString, thisFont).Width / 2, Single), CType((Me.Height / 160) * 64, Single))
 
         stubBrush.Color = Color.FromArgb(240, 242, 242)
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 5.5, Single), FontStyle.Bold, GraphicsUnit.Pixel)
         ' 12-hour form, lower-cased, for example "at 07:05 pm". The am/pm text follows the current
         ' culture.
@@ -355,6 +358,7 @@ Public Class frmCountdown
         timeRemaining = ((trainDepartTime(0).Hour * 60) + trainDepartTime(0).Minute) - ((Now.Hour * 60) + Now.Minute)
         titleString = timeRemaining.ToString
         stubBrush.Color = Color.FromArgb(244, 248, 248)
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 27, Single), FontStyle.Regular, GraphicsUnit.Pixel)
         gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 3) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 160) * 69.5, Single))
         ' Only exactly 1 takes the singular.
@@ -363,6 +367,7 @@ Public Class frmCountdown
         Else
             titleString = "minutes"
         End If
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 8, Single), FontStyle.Bold, GraphicsUnit.Pixel)
         gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 3) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 160) * 100, Single))
 
@@ -395,12 +400,14 @@ Public Class frmCountdown
         If trainCount > 1 Then
             'Draw the centre block
             stubBrush.Color = Color.FromArgb(200, 229, 246)
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 4, FontStyle.Bold, GraphicsUnit.Pixel)
             titleString = "Domestic & International"
 
             gfx.DrawString(titleString, thisFont, stubBrush, CType(((Me.Width / 3) * 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 160) * 64, Single))
 
             stubBrush.Color = Color.FromArgb(240, 242, 242)
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 5.5, Single), FontStyle.Bold, GraphicsUnit.Pixel)
             titleString = "at " & trainDepartTime(1).ToString("hh:mm tt").ToLower
 
@@ -410,6 +417,7 @@ Public Class frmCountdown
             timeRemaining = ((trainDepartTime(1).Hour * 60) + trainDepartTime(1).Minute) - ((Now.Hour * 60) + Now.Minute)
             titleString = timeRemaining.ToString
             stubBrush.Color = Color.FromArgb(244, 248, 248)
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 27, Single), FontStyle.Regular, GraphicsUnit.Pixel)
             gfx.DrawString(titleString, thisFont, stubBrush, CType(((Me.Width / 3) * 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 160) * 69.5, Single))
             If timeRemaining = 1 Then
@@ -417,6 +425,7 @@ Public Class frmCountdown
             Else
                 titleString = "minutes"
             End If
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 8, Single), FontStyle.Bold, GraphicsUnit.Pixel)
             gfx.DrawString(titleString, thisFont, stubBrush, CType(((Me.Width / 3) * 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 160) * 100, Single))
 
@@ -468,6 +477,7 @@ Public Class frmCountdown
         ' on unit 28.5.
         gfx.DrawString(titleString, thisFont, stubBrush, CType(Me.Width / 2 - gfx.MeasureString(titleString, thisFont).Width / 2, Single), CType(((Me.Height / 270) * 28.5) - gfx.MeasureString(TimeString, thisFont).Height / 2, Single))
 
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 8.5, Single), FontStyle.Regular, GraphicsUnit.Pixel)
         titleString = "to Domestic and International"
         gfx.DrawString(titleString, thisFont, Brushes.White, CType(Me.Width / 2 - gfx.MeasureString(titleString, thisFont).Width / 2, Single), CType((Me.Height / 270) * 43, Single))
@@ -520,6 +530,7 @@ Public Class frmCountdown
 
         ' Draw the time departure
         stubBrush.Color = Color.FromArgb(240, 242, 242)
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 5.5, Single), FontStyle.Bold, GraphicsUnit.Pixel)
         titleString = "at " & trainDepartTime(0).ToString("hh:mm tt").ToLower
 
@@ -529,6 +540,7 @@ Public Class frmCountdown
         timeRemaining = ((trainDepartTime(0).Hour * 60) + trainDepartTime(0).Minute) - ((Now.Hour * 60) + Now.Minute)
         titleString = timeRemaining.ToString
         stubBrush.Color = Color.FromArgb(244, 248, 248)
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 36, Single), FontStyle.Regular, GraphicsUnit.Pixel)
         gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 270) * 73, Single))
         If timeRemaining = 1 Then
@@ -536,6 +548,7 @@ Public Class frmCountdown
         Else
             titleString = "minutes"
         End If
+        thisFont.Dispose()
         thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 8, Single), FontStyle.Bold, GraphicsUnit.Pixel)
         gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 270) * 114, Single))
 
@@ -564,6 +577,7 @@ Public Class frmCountdown
 
         If trainCount > 1 Then
             stubBrush.Color = Color.FromArgb(240, 242, 242)
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 5.5, Single), FontStyle.Bold, GraphicsUnit.Pixel)
             titleString = "at " & trainDepartTime(1).ToString("hh:mm tt").ToLower
 
@@ -573,6 +587,7 @@ Public Class frmCountdown
             timeRemaining = ((trainDepartTime(1).Hour * 60) + trainDepartTime(1).Minute) - ((Now.Hour * 60) + Now.Minute)
             titleString = timeRemaining.ToString
             stubBrush.Color = Color.FromArgb(244, 248, 248)
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 36, Single), FontStyle.Regular, GraphicsUnit.Pixel)
             gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 270) * 157, Single))
             If timeRemaining = 1 Then
@@ -580,6 +595,7 @@ Public Class frmCountdown
             Else
                 titleString = "minutes"
             End If
+            thisFont.Dispose()
             thisFont = New Font(privateFonts.Families(0), CType((Me.Height / 270) * 8, Single), FontStyle.Bold, GraphicsUnit.Pixel)
             gfx.DrawString(titleString, thisFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2), Single), CType((Me.Height / 270) * 198, Single))
 
@@ -634,6 +650,7 @@ Public Class frmCountdown
         gfx.FillRectangle(stubBrush, CType((Me.Width / 286) * 189, Single), 0, CType(Me.Width - ((Me.Width / 286) * 189), Single), CType(Me.Height - ((Me.Height / 160) * 19), Single))
         gfx.DrawString(topLabelString, topLabelFont, Brushes.White, CType((Me.Width / 286) * 237 - gfx.MeasureString(topLabelString, topLabelFont).Width / 2, Single), CType((Me.Height / 160) * 10, Single))
 
+        topLabelFont.Dispose()
         topLabelFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 5, FontStyle.Regular, GraphicsUnit.Pixel)
         topLabelString = "to Domestic and International"
         gfx.DrawString(topLabelString, topLabelFont, Brushes.White, CType((Me.Width / 286) * 237 - gfx.MeasureString(topLabelString, topLabelFont).Width / 2, Single), CType((Me.Height / 160) * 23, Single))
@@ -694,6 +711,7 @@ Public Class frmCountdown
         gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 286) * 238 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 68.5, Single))
         timeRemaining = ((trainDepartTime(0).Hour * 60) + trainDepartTime(0).Minute) - ((Now.Hour * 60) + Now.Minute)
         topLabelString = timeRemaining.ToString & " min"
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 11.5, Single), FontStyle.Regular, GraphicsUnit.Pixel)
         gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 286) * 238 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 49.5, Single))
 
@@ -725,6 +743,7 @@ Public Class frmCountdown
             ' 70 by 46 units.
             gfx.FillRectangle(Brushes.White, CType((Me.Width / 286) * 203, Single), CType((Me.Height / 160) * 85, Single), CType((Me.Width / 286) * 70, Single), CType((Me.Height / 160) * 46, Single))
 
+            departureFont.Dispose()
             departureFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 3.5, FontStyle.Bold, GraphicsUnit.Pixel)
             topLabelString = "Domestic & International"
             gfx.DrawString(topLabelString, departureFont, Brushes.Black, CType((Me.Width / 286) * 238 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 94, Single))
@@ -734,6 +753,7 @@ Public Class frmCountdown
             gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 286) * 238 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 119.5, Single))
             timeRemaining = ((trainDepartTime(1).Hour * 60) + trainDepartTime(1).Minute) - ((Now.Hour * 60) + Now.Minute)
             topLabelString = timeRemaining.ToString & " min"
+            departureFont.Dispose()
             departureFont = New Font(privateFonts.Families(0), CType((Me.Height / 160) * 11.5, Single), FontStyle.Regular, GraphicsUnit.Pixel)
             gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 286) * 238 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 101, Single))
 
@@ -753,10 +773,12 @@ Public Class frmCountdown
         End If
 
         ' Draw the bottom label
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 10, FontStyle.Regular, GraphicsUnit.Pixel)
         topLabelString = "Direct to the Airport"
         gfx.DrawString(topLabelString, departureFont, Brushes.White, CType((Me.Width / 286) * 91 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 160) * 14, Single))
 
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 5, FontStyle.Bold, GraphicsUnit.Pixel)
         ' Names 0 to 2 are drawn unconditionally, so stationNames must hold at least three
         ' entries. At most 24 are placed, in three columns of eight.
@@ -829,6 +851,7 @@ Public Class frmCountdown
 
         stubBrush.Dispose()
         departureFont.Dispose()
+        topLabelFont.Dispose()
         arcPen.Dispose()
     End Sub
 
@@ -862,6 +885,7 @@ Public Class frmCountdown
         gfx.FillRectangle(stubBrush, 0, CType((Me.Height / 270) * 173, Single), CType(Me.Width, Single), CType((Me.Height / 270) * 78, Single))
         gfx.DrawString(topLabelString, topLabelFont, Brushes.White, CType((Me.Width / 2) - (gfx.MeasureString(topLabelString, topLabelFont).Width / 2), Single), CType((Me.Height / 270) * 178, Single))
 
+        topLabelFont.Dispose()
         topLabelFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 5, FontStyle.Regular, GraphicsUnit.Pixel)
         topLabelString = "to Domestic and International"
         gfx.DrawString(topLabelString, topLabelFont, Brushes.White, CType((Me.Width / 2) - (gfx.MeasureString(topLabelString, topLabelFont).Width / 2), Single), CType((Me.Height / 270) * 189, Single))
@@ -922,6 +946,7 @@ Public Class frmCountdown
         gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 153) * 38.5 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 236, Single))
         timeRemaining = ((trainDepartTime(0).Hour * 60) + trainDepartTime(0).Minute) - ((Now.Hour * 60) + Now.Minute)
         topLabelString = timeRemaining.ToString & " min"
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 11.5, FontStyle.Regular, GraphicsUnit.Pixel)
         gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 153) * 38.5 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 218, Single))
 
@@ -950,6 +975,7 @@ Public Class frmCountdown
             ' at 114.5 and 38.5.
             gfx.FillRectangle(Brushes.White, CType((Me.Width / 153) * 81, Single), CType((Me.Height / 270) * 202.5, Single), CType((Me.Width / 153) * 67, Single), CType((Me.Height / 270) * 44, Single))
 
+            departureFont.Dispose()
             departureFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 3.5, FontStyle.Bold, GraphicsUnit.Pixel)
             topLabelString = "Domestic & International"
             gfx.DrawString(topLabelString, departureFont, Brushes.Black, CType((Me.Width / 153) * 114.5 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 211, Single))
@@ -959,6 +985,7 @@ Public Class frmCountdown
             gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 153) * 114.5 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 236, Single))
             timeRemaining = ((trainDepartTime(1).Hour * 60) + trainDepartTime(1).Minute) - ((Now.Hour * 60) + Now.Minute)
             topLabelString = timeRemaining.ToString & " min"
+            departureFont.Dispose()
             departureFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 11.5, FontStyle.Regular, GraphicsUnit.Pixel)
             gfx.DrawString(topLabelString, departureFont, stubBrush, CType((Me.Width / 153) * 114.5 - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 218, Single))
 
@@ -978,10 +1005,12 @@ Public Class frmCountdown
         End If
 
         ' Draw the bottom label
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 10, FontStyle.Regular, GraphicsUnit.Pixel)
         topLabelString = "Direct to the Airport"
         gfx.DrawString(topLabelString, departureFont, Brushes.White, CType((Me.Width / 2) - gfx.MeasureString(topLabelString, departureFont).Width / 2, Single), CType((Me.Height / 270) * 11, Single))
 
+        departureFont.Dispose()
         departureFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 5, FontStyle.Bold, GraphicsUnit.Pixel)
         ' Same rule in portrait: at least three names and at most 24, here in two columns of
         ' twelve.
@@ -1054,6 +1083,7 @@ Public Class frmCountdown
 
         stubBrush.Dispose()
         departureFont.Dispose()
+        topLabelFont.Dispose()
         arcPen.Dispose()
     End Sub
 
@@ -1114,6 +1144,7 @@ Public Class frmCountdown
         gfx.TextRenderingHint = TextRenderingHint.AntiAlias
         gfx.DrawString(nextDepartureString, firstRunFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType((Me.Height / 160) * 28.5, Single))
 
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 7, FontStyle.Regular, GraphicsUnit.Point)
         nextDepartureString = "Services will resume at:"
         gfx.DrawString(nextDepartureString, firstRunFont, Brushes.White, CType((Me.Width / 2) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType((Me.Height / 160) * 43, Single))
@@ -1278,6 +1309,7 @@ Public Class frmCountdown
         gfx.FillRectangle(stubBrush, CType((Me.Width / 2) + ((Me.Width / 286) * 5), Single), CType((Me.Height / 160) * 88.5, Single), CType((Me.Width / 286) * 39, Single), CType(Me.Height / 160, Single))
 
         ' Draw the colon between the hour and minutes
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 18, FontStyle.Regular, GraphicsUnit.Point)
         ' The colon is centred on unit 88, at the seam between the halves.
         gfx.DrawString(":", firstRunFont, Brushes.White, CType((Me.Width / 2) - gfx.MeasureString(":", firstRunFont).Width / 2, Single), CType(((Me.Height / 160) * 88) - (gfx.MeasureString(":", firstRunFont).Height / 2), Single))
@@ -1299,6 +1331,7 @@ Public Class frmCountdown
         ' 24.5 right of centre is the centre of the right block
         gfx.DrawString(nextDepartureString, firstRunFont, stubBrush, CType((Me.Width / 2) + ((Me.Width / 286) * 24.5) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType(((Me.Height / 160) * 90) - (gfx.MeasureString(nextDepartureString, firstRunFont).Height / 2), Single))
 
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 160) * 5, FontStyle.Regular, GraphicsUnit.Point)
         ' Unlike the "tt" format, this marker does not depend on the culture's AM/PM designators.
         If nextDeparture.Hour < 12 Then
@@ -1338,6 +1371,7 @@ Public Class frmCountdown
         nextDepartureString = "has already departed."
         gfx.DrawString(nextDepartureString, firstRunFont, stubBrush, CType((Me.Width / 2) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType((Me.Height / 270) * 72, Single))
 
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 7, FontStyle.Regular, GraphicsUnit.Point)
         nextDepartureString = "Services will resume at:"
         gfx.DrawString(nextDepartureString, firstRunFont, Brushes.White, CType((Me.Width / 2) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType((Me.Height / 270) * 95, Single))
@@ -1486,6 +1520,7 @@ Public Class frmCountdown
         gfx.FillRectangle(stubBrush, CType((Me.Width / 2) + ((Me.Width / 153) * 5), Single), CType((Me.Height / 270) * 143.5, Single), CType((Me.Width / 153) * 39, Single), CType(Me.Height / 270, Single))
 
         ' Draw the colon between the hour and minutes
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 18, FontStyle.Regular, GraphicsUnit.Point)
         gfx.DrawString(":", firstRunFont, Brushes.White, CType((Me.Width / 2) - gfx.MeasureString(":", firstRunFont).Width / 2, Single), CType(((Me.Height / 270) * 143) - (gfx.MeasureString(":", firstRunFont).Height / 2), Single))
 
@@ -1504,6 +1539,7 @@ Public Class frmCountdown
         ' 24.5 right of centre is the centre of the right block
         gfx.DrawString(nextDepartureString, firstRunFont, stubBrush, CType((Me.Width / 2) + ((Me.Width / 153) * 24.5) - (gfx.MeasureString(nextDepartureString, firstRunFont).Width / 2), Single), CType(((Me.Height / 270) * 145) - (gfx.MeasureString(nextDepartureString, firstRunFont).Height / 2), Single))
 
+        firstRunFont.Dispose()
         firstRunFont = New Font(privateFonts.Families(0), (Me.Height / 270) * 5, FontStyle.Regular, GraphicsUnit.Point)
         If nextDeparture.Hour < 12 Then
             nextDepartureString = "AM"
@@ -1654,6 +1690,7 @@ Public Class frmCountdown
                 Me.Invalidate()
             End If
         Else
+            afterNameFont.Dispose()
             ' Change the font size to grow the text and then shrink it again
             Select Case animationCount
                 ' The size climbs 5, 5.2, 5.4, 5.6 to 5.8 at tick 5 and falls back to 5 by tick 9.
