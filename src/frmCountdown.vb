@@ -81,7 +81,7 @@ Public Class frmCountdown
         '	    2. Photos
         '=========================================================
         Dim scheduleID As Integer
-        Dim seasonPeriod As String
+        Dim fieldName As String
 
         ' Get the ID for today's schedule
 		dbCommand.CommandText = "select schedule_id from Public_Holidays where holiday_date = #" & Today.ToString("MM/dd/yyyy") & "#"
@@ -115,11 +115,11 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Get the departure times for this station and see if there is one within the next hour
         windowStart = Now
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & windowStart.ToString("HH:mm") & "# and " & fieldName & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
 
         ' The window is strictly after the current minute and up to and including one hour later,
         ' compared as 24-hour HH:mm literals. Example: at 14:03 it matches 14:04 through 15:03.
@@ -269,7 +269,7 @@ Public Class frmCountdown
         Dim timeRemaining As Integer
         Dim titleString As String
         Dim thisFont As Font
-        Dim seasonPeriod As String
+        Dim fieldName As String
         Dim scheduleID As Integer
         Dim trainCount As Integer
         Dim trainDepartTime() As DateTime
@@ -312,7 +312,7 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Calculate the difference between now and the next train departure time from this station
         trainCount = 0
@@ -322,7 +322,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & windowStart.ToString("HH:mm") & "# and " & fieldName & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
         ' Same window as drawScreen. Rows come back in time order, so index 0 is the next
         ' departure and index 1 the one after.
         dbReader = dbCommand.ExecuteReader
@@ -463,7 +463,7 @@ Public Class frmCountdown
         Dim timeRemaining As Integer
         Dim titleString As String
         Dim thisFont As Font
-        Dim seasonPeriod As String
+        Dim fieldName As String
         Dim scheduleID As Integer
         Dim trainCount As Integer
         Dim trainDepartTime() As DateTime
@@ -506,7 +506,7 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Calculate the difference between now and the next train departure time from this station
         trainCount = 0
@@ -514,7 +514,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & windowStart.ToString("HH:mm") & "# and " & fieldName & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
         ' Same window as drawScreen, earliest first, so index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 
@@ -633,7 +633,7 @@ Public Class frmCountdown
         Dim topLabelFont As Font
         Dim departureFont As Font
         Dim topLabelString As String
-        Dim seasonPeriod As String
+        Dim fieldName As String
         Dim scheduleID As Integer
         Dim trainCount As Integer
         Dim timeRemaining As Integer
@@ -679,7 +679,7 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Calculate the difference between now and the next train departure time from this station
         trainCount = 0
@@ -687,7 +687,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & windowStart.ToString("HH:mm") & "# and " & fieldName & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
         ' Same window and order as drawScreen; index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 
@@ -868,7 +868,7 @@ Public Class frmCountdown
         Dim topLabelFont As Font
         Dim departureFont As Font
         Dim topLabelString As String
-        Dim seasonPeriod As String
+        Dim fieldName As String
         Dim scheduleID As Integer
         Dim trainCount As Integer
         Dim timeRemaining As Integer
@@ -914,7 +914,7 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Calculate the difference between now and the next train departure time from this station
         trainCount = 0
@@ -922,7 +922,7 @@ Public Class frmCountdown
         trainDepartTime = Nothing
 
         ' Now get all departures for this station in the next hour
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & windowStart.ToString("HH:mm") & "# and " & seasonPeriod & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & windowStart.ToString("HH:mm") & "# and " & fieldName & " <= #" & If(windowStart.Hour = 23, "23:59", windowStart.AddHours(1).ToString("HH:mm")) & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
         ' Same window and order as drawScreen; index 0 is the next departure.
         dbReader = dbCommand.ExecuteReader
 
@@ -1134,7 +1134,7 @@ Public Class frmCountdown
         Dim nextDeparture As Date
         Dim stubBrush As SolidBrush
         Dim scheduleID As Integer
-        Dim seasonPeriod As String
+        Dim fieldName As String
 
         ' First write the top text and stub
         stubBrush = New SolidBrush(Color.FromArgb(252, 175, 23))
@@ -1172,12 +1172,12 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Get the time of the next departure
         nextDeparture = Nothing
         ' No upper bound here: any later departure today, earliest first.
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & Now.ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
 
         dbReader = dbCommand.ExecuteReader
         dbReader.Read()
@@ -1215,7 +1215,7 @@ Public Class frmCountdown
             End If
             dbReader.Close()
 
-            dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where schedule_id = " & scheduleID.ToString & " and " & seasonPeriod & " is not null order by " & seasonPeriod
+            dbCommand.CommandText = "select " & fieldName & " from Train_Departures where schedule_id = " & scheduleID.ToString & " and " & fieldName & " is not null order by " & fieldName
 
             dbReader = dbCommand.ExecuteReader
             dbReader.Read()
@@ -1358,7 +1358,7 @@ Public Class frmCountdown
         Dim nextDeparture As Date
         Dim stubBrush As SolidBrush
         Dim scheduleID As Integer
-        Dim seasonPeriod As String
+        Dim fieldName As String
 
         ' First write the top text and stub
         stubBrush = New SolidBrush(Color.FromArgb(252, 175, 23))
@@ -1399,11 +1399,11 @@ Public Class frmCountdown
 
         ' Get the name of the field in the Train_Departures table where
         ' the departure times for this screen's station are stored
-        seasonPeriod = getFieldName(stationID)
+        fieldName = getFieldName(stationID)
 
         ' Get the time of the next departure
         nextDeparture = Nothing
-        dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where " & seasonPeriod & " is not null and " & seasonPeriod & " > #" & Now.ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & seasonPeriod
+        dbCommand.CommandText = "select " & fieldName & " from Train_Departures where " & fieldName & " is not null and " & fieldName & " > #" & Now.ToString("HH:mm") & "# and schedule_id = " & scheduleID.ToString & " order by " & fieldName
 
         dbReader = dbCommand.ExecuteReader
         dbReader.Read()
@@ -1438,7 +1438,7 @@ Public Class frmCountdown
             End If
             dbReader.Close()
 
-            dbCommand.CommandText = "select " & seasonPeriod & " from Train_Departures where schedule_id = " & scheduleID.ToString & " and " & seasonPeriod & " is not null order by " & seasonPeriod
+            dbCommand.CommandText = "select " & fieldName & " from Train_Departures where schedule_id = " & scheduleID.ToString & " and " & fieldName & " is not null order by " & fieldName
 
             dbReader = dbCommand.ExecuteReader
             dbReader.Read()
