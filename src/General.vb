@@ -21,25 +21,25 @@ Module General
     ''' Station IDs run from 0 to 18 without gaps, in line order. Each one needs a matching Case in
     ''' getFieldName.
     ''' </summary>
-    Public Const HOTEL_VarsityLakes As Integer = 0
-    Public Const HOTEL_Robina As Integer = 1
-    Public Const HOTEL_Nerang As Integer = 2
-    Public Const HOTEL_Helensvale As Integer = 3
-    Public Const HOTEL_Coomera As Integer = 4
-    Public Const HOTEL_Ormeau As Integer = 5
-    Public Const HOTEL_Beenleigh As Integer = 6
-    Public Const HOTEL_Loganlea As Integer = 7
-    Public Const HOTEL_Altandi As Integer = 8
-    Public Const HOTEL_ParkRoad As Integer = 9
-    Public Const HOTEL_SouthBank As Integer = 10
-    Public Const HOTEL_SouthBrisbane As Integer = 11
-    Public Const HOTEL_RomaStreet As Integer = 12
-    Public Const HOTEL_Central As Integer = 13
-    Public Const HOTEL_FortitudeValley As Integer = 14
-    Public Const HOTEL_BowenHills As Integer = 15
-    Public Const HOTEL_Albion As Integer = 16
-    Public Const HOTEL_Wooloowin As Integer = 17
-    Public Const HOTEL_EagleJunction As Integer = 18
+    Public Const STATION_VarsityLakes As Integer = 0
+    Public Const STATION_Robina As Integer = 1
+    Public Const STATION_Nerang As Integer = 2
+    Public Const STATION_Helensvale As Integer = 3
+    Public Const STATION_Coomera As Integer = 4
+    Public Const STATION_Ormeau As Integer = 5
+    Public Const STATION_Beenleigh As Integer = 6
+    Public Const STATION_Loganlea As Integer = 7
+    Public Const STATION_Altandi As Integer = 8
+    Public Const STATION_ParkRoad As Integer = 9
+    Public Const STATION_SouthBank As Integer = 10
+    Public Const STATION_SouthBrisbane As Integer = 11
+    Public Const STATION_RomaStreet As Integer = 12
+    Public Const STATION_Central As Integer = 13
+    Public Const STATION_FortitudeValley As Integer = 14
+    Public Const STATION_BowenHills As Integer = 15
+    Public Const STATION_Albion As Integer = 16
+    Public Const STATION_Wooloowin As Integer = 17
+    Public Const STATION_EagleJunction As Integer = 18
 
 #End Region
 
@@ -61,43 +61,43 @@ Module General
         Dim fieldName As String = ""
 
         Select Case stationID
-            Case HOTEL_VarsityLakes
+            Case STATION_VarsityLakes
                 fieldName = "varsitylakes"
-            Case HOTEL_Robina
+            Case STATION_Robina
                 fieldName = "robina"
-            Case HOTEL_Nerang
+            Case STATION_Nerang
                 fieldName = "nerang"
-            Case HOTEL_Helensvale
+            Case STATION_Helensvale
                 fieldName = "helensvale"
-            Case HOTEL_Coomera
+            Case STATION_Coomera
                 fieldName = "coomera"
-            Case HOTEL_Ormeau
+            Case STATION_Ormeau
                 fieldName = "ormeau"
-            Case HOTEL_Beenleigh
+            Case STATION_Beenleigh
                 fieldName = "beenleigh"
-            Case HOTEL_Loganlea
+            Case STATION_Loganlea
                 fieldName = "loganlea"
-            Case HOTEL_Altandi
+            Case STATION_Altandi
                 fieldName = "altandi"
-            Case HOTEL_ParkRoad
+            Case STATION_ParkRoad
                 fieldName = "parkroad"
-            Case HOTEL_SouthBank
+            Case STATION_SouthBank
                 fieldName = "southbank"
-            Case HOTEL_SouthBrisbane
+            Case STATION_SouthBrisbane
                 fieldName = "southbrisbane"
-            Case HOTEL_RomaStreet
+            Case STATION_RomaStreet
                 fieldName = "romastreet"
-            Case HOTEL_Central
+            Case STATION_Central
                 fieldName = "central"
-            Case HOTEL_FortitudeValley
+            Case STATION_FortitudeValley
                 fieldName = "fortitudevalley"
-            Case HOTEL_BowenHills
+            Case STATION_BowenHills
                 fieldName = "bowenhills"
-            Case HOTEL_Albion
+            Case STATION_Albion
                 fieldName = "albion"
-            Case HOTEL_Wooloowin
+            Case STATION_Wooloowin
                 fieldName = "wooloowin"
-            Case HOTEL_EagleJunction
+            Case STATION_EagleJunction
                 fieldName = "eaglejunction"
         End Select
 
