@@ -1616,7 +1616,7 @@ Public Class frmCountdown
     ''' stations.
     ''' </summary>
     Private Sub ScreenTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScreenTimer.Tick
-        ' Increment timeCount
+        ' Increment timerCount
         timerCount = timerCount + 1
 
         ' timer is set to tick every second.  After 15 seconds, the timer ends and the next screen is drawn.
@@ -1641,7 +1641,7 @@ Public Class frmCountdown
         Dim horizontalScale As Single
         Dim activeBrush As SolidBrush
         Dim nameFont As Font
-		Dim afterNameFont As Font
+		Dim frameFont As Font
 		Dim nameString As String
         Dim gfx As Graphics
         Dim textBitmap As Bitmap
@@ -1666,7 +1666,7 @@ Public Class frmCountdown
         ' Set up a brush for drawing text and colour animation
         activeBrush = New SolidBrush(Color.FromArgb(61, 130, 195))
         ' Normal font size is 5
-        afterNameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
+        frameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
         ' Highlight font size is 5.8
         nameFont = New Font(privateFonts.Families(0), Scale * 5.8, FontStyle.Bold, GraphicsUnit.Pixel)
         ' This is read before the advance check. stationNames must hold at least stationNameCount
@@ -1690,30 +1690,30 @@ Public Class frmCountdown
                 Me.Invalidate()
             End If
         Else
-            afterNameFont.Dispose()
+            frameFont.Dispose()
             ' Change the font size to grow the text and then shrink it again
             Select Case animationCount
                 ' The size climbs 5, 5.2, 5.4, 5.6 to 5.8 at tick 5 and falls back to 5 by tick 9.
                 ' The colour Select below follows the same rise and fall, from pale to full yellow
                 ' and back.
                 Case 1
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 2
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.2, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.2, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 3
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.4, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.4, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 4
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.6, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.6, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 5
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.8, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.8, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 6
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.6, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.6, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 7
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.4, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.4, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 8
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5.2, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5.2, FontStyle.Bold, GraphicsUnit.Pixel)
                 Case 9, 10
-                    afterNameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
+                    frameFont = New Font(privateFonts.Families(0), Scale * 5, FontStyle.Bold, GraphicsUnit.Pixel)
             End Select
 
             Dim drawPosX As Single = 0
@@ -1913,7 +1913,7 @@ Public Class frmCountdown
             End Select
 
             ' Draw the name in the bitmap
-            textGraphics.DrawString(nameString, afterNameFont, activeBrush, 0, 0)
+            textGraphics.DrawString(nameString, frameFont, activeBrush, 0, 0)
 
             ' Draw the image on the form at the station's position
             gfx.DrawImage(textBitmap, drawPosX, drawPosY)
@@ -1923,7 +1923,7 @@ Public Class frmCountdown
             textBitmap.Dispose()
         End If
 
-        afterNameFont.Dispose()
+        frameFont.Dispose()
         nameFont.Dispose()
         activeBrush.Dispose()
         gfx.Dispose()
