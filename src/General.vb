@@ -148,8 +148,6 @@ Module General
     ''' shows the reason and returns False.
     ''' </summary>
     Public Function connectToDatabase() As Boolean
-        Dim connected As Boolean = False
-
         Dim dbFilePath As String
         ' CommonApplicationData is shared by all Windows users, so every account reads the same
         ' database file.
@@ -170,12 +168,10 @@ Module General
 
         Catch ex As Exception
             MsgBox("SelnoVel was unable to open the local data table!" & vbNewLine & "Reason: " & ex.Message, vbCritical)
-            Return connected
+            Return False
         End Try
 
-        connected = True
-
-        Return connected
+        Return True
     End Function
 
     ''' <summary>

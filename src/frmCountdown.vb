@@ -882,7 +882,7 @@ Public Class frmCountdown
 
         ' The band spans units 173 to 251 across the full width, ending where the 19-unit logo
         ' band begins (270 - 19 = 251).
-        gfx.FillRectangle(stubBrush, 0, CType((Me.Height / 270) * 173, Single), CType(Me.Width, Single), CType((Me.Height / 270) * 78, Single))
+        gfx.FillRectangle(stubBrush, 0, CType((Me.Height / 270) * 173, Single), Me.Width, CType((Me.Height / 270) * 78, Single))
         gfx.DrawString(topLabelString, topLabelFont, Brushes.White, CType((Me.Width / 2) - (gfx.MeasureString(topLabelString, topLabelFont).Width / 2), Single), CType((Me.Height / 270) * 178, Single))
 
         topLabelFont.Dispose()
@@ -1602,7 +1602,7 @@ Public Class frmCountdown
 		' The circle is centred horizontally and half a line above mid-height. Its diameter is 10
 		' px more than the width of "Discounted Tickets", so it clears that line by 5 px on each
 		' side. The pen width and these margins are in pixels and do not scale.
-		gfx.DrawEllipse(circlePen, CInt((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2)) - 5, CInt((Me.Height / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2) - (gfx.MeasureString(titleString, thisFont).Height * 0.5)) - 5, CType((gfx.MeasureString(titleString, thisFont).Width + 10), Single), CType((gfx.MeasureString(titleString, thisFont).Width + 10), Single))
+		gfx.DrawEllipse(circlePen, CInt((Me.Width / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2)) - 5, CInt((Me.Height / 2) - (gfx.MeasureString(titleString, thisFont).Width / 2) - (gfx.MeasureString(titleString, thisFont).Height * 0.5)) - 5, gfx.MeasureString(titleString, thisFont).Width + 10, gfx.MeasureString(titleString, thisFont).Width + 10)
 
         stubBrush.Dispose()
         thisFont.Dispose()
@@ -1967,7 +1967,7 @@ Public Class frmCountdown
 
         ' Draw a logo depending on the size of the bottom band
         logoHeight = Scale * 19
-        e.Graphics.FillRectangle(Brushes.White, 0, Me.Height - logoHeight, CType(Me.Width, Single), logoHeight)
+        e.Graphics.FillRectangle(Brushes.White, 0, Me.Height - logoHeight, Me.Width, logoHeight)
 
 		logoRectangle = New Rectangle
 
